@@ -75,7 +75,7 @@ Public Class Form1
             ' The second slot is only looked at when the first one was newly added.
             If installSelector.Items.Contains(locArr(0)) = False Then
                 installSelector.Items.Add(locArr(0))
-                If locArr(1) IsNot Nothing And installSelector.Items.Contains(locArr(1)) = False Then
+                If locArr(1) IsNot Nothing AndAlso installSelector.Items.Contains(locArr(1)) = False Then
                     installSelector.Items.Add(locArr(1))
                 End If
             End If
