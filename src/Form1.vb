@@ -13,10 +13,11 @@ Public Class Form1
 
     'internet and file transfer declarations..
 
+    ' The proxy names go as plain ANSI pointers: Mono cannot marshal vbNullString as a VB string.
     Private Declare Function InternetOpen Lib "wininet.dll" _
     Alias "InternetOpenA" (ByVal sAgent As String, _
-    ByVal lAccessType As Integer, ByVal sProxyName As _
-    String, ByVal sProxyBypass As String, ByVal lFlags As _
+    ByVal lAccessType As Integer, <MarshalAs(UnmanagedType.LPStr)> ByVal sProxyName As _
+    String, <MarshalAs(UnmanagedType.LPStr)> ByVal sProxyBypass As String, ByVal lFlags As _
     Integer) As Integer
 
     Private Declare Function InternetConnect Lib "wininet.dll" _
