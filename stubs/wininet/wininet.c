@@ -21,8 +21,6 @@ typedef struct {
 
 static handle_t handles[MAX_HANDLES];
 
-static char *copy(const char *s) { return s ? strdup(s) : NULL; }
-
 static int new_handle(void)
 {
     for (int i = 1; i < MAX_HANDLES; i++)
@@ -55,9 +53,9 @@ int InternetConnectA(int session, const char *server, int port, const char *user
     int h = new_handle();
     if (!h) return 0;
     handles[h].is_connection = 1;
-    handles[h].server = copy(server);
-    handles[h].user = copy(user ? user : "anonymous");
-    handles[h].password = copy(password ? password : "");
+    handles[h].server = strdup(server);
+    handles[h].user = strdup(user ? user : "anonymous");
+    handles[h].password = strdup(password ? password : "");
     handles[h].port = port ? port : INTERNET_DEFAULT_FTP_PORT;
     return h;
 }
