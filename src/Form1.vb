@@ -88,7 +88,7 @@ Public Class Form1
 
     Private Sub installFind_Click(sender As Object, e As EventArgs) Handles installFind.Click
 
-        installFinder.ShowDialog()
+        If installFinder.ShowDialog() <> DialogResult.OK Then Return
 
         If installSelector.Items.Contains(installFinder.SelectedPath) = False Then
             If installSelector.Items.Contains("No active GC installs...") Then

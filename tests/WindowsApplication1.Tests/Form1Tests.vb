@@ -30,17 +30,18 @@ Public Class Form1Tests
     End Sub
 
     ''' <summary>
-    ''' Runs the action, accepting each modal window (message or folder dialog) that it opens, and
-    ''' returns how many opened.
+    ''' Runs the action, accepting (or cancelling) each modal window (message or folder dialog) that
+    ''' it opens, and returns how many opened.
     ''' </summary>
-    Private Function Dismissing(action As Action) As Integer
+    Private Function Dismissing(action As Action, Optional accept As Boolean = True) As Integer
         Dim seen As New List(Of Form)
         Using closer As New Timer With {.Interval = 100}
             AddHandler closer.Tick, Sub()
                                         For Each open In Application.OpenForms.Cast(Of Form).ToList()
                                             If open IsNot form AndAlso Not seen.Contains(open) Then
                                                 seen.Add(open)
-                                                open.AcceptButton.PerformClick()
+                                                Dim button = If(accept, open.AcceptButton, open.CancelButton)
+                                                button.PerformClick()
                                             End If
                                         Next
                                     End Sub
@@ -83,7 +84,10 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub FindListsTheChosenFolderOnceInPlaceOfThePlaceholder()
+    Public Sub FindListsTheChosenFolderOnceInPlaceOfThePlaceholderAndNothingOnCancel()
+        Dismissing(AddressOf form.installFind.PerformClick, accept:=False)
+        Assert.Equal({Placeholder}, Items(form.installSelector))
+
         AddInstall(dir)
         AddInstall(dir)
         Assert.Equal({dir}, Items(form.installSelector))
