@@ -55,6 +55,7 @@ Public Class Form1
             ' "C:\Sierra\GC".
             locArr(0) = verify.GetValue("path").ToString.Substring(0, verify.GetValue("path").ToString.Length() - 1)
         End If
+        If verify IsNot Nothing Then verify.Close()
 
         ' i becomes 1 only when the registry gave a path, so the fixed folder lands in slot 1
         ' then, and in slot 0 otherwise.
