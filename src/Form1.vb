@@ -7,7 +7,8 @@ Public Class Form1
 
     ''' <summary>
     ''' Index in modOptions of the one mod currently extracted, or -1 when none is. The index stays
-    ''' valid only while modOptions keeps its order and content.
+    ''' valid only while modOptions keeps its order and content, so a new search moves it along with
+    ''' the mod, and a change of install resets it.
     ''' </summary>
     Private activeMod As Integer = -1
 
@@ -156,6 +157,7 @@ Public Class Form1
         ' Mods are listed per install folder, so a different selection invalidates the current
         ' list.
         modOptions.Items.Clear()
+        activeMod = -1
         addRemoveName()
     End Sub
 
@@ -164,9 +166,12 @@ Public Class Form1
         If installSelector.SelectedIndex <> -1 And installSelector.Items.Contains("No active GC installs...") = False Then
             ' The "[MOD]" test runs on the full path, not just the file name.
             Dim modDir = From modFiles In Directory.EnumerateFiles(installSelector.SelectedItem.ToString, "*.zip", SearchOption.TopDirectoryOnly) Where modFiles.Contains("[MOD]") = True
+            ' The active mod, when listed again, keeps its "[ACTIVE!] " prefix and activeMod its index.
+            Dim active As String = If(activeMod = -1, Nothing, modOptions.Items(activeMod).ToString.Substring(10))
             modOptions.Items.Clear()
+            activeMod = -1
             For Each foundZip In modDir
-                modOptions.Items.Add(foundZip)
+                If foundZip = active Then activeMod = modOptions.Items.Add("[ACTIVE!] " & foundZip) Else modOptions.Items.Add(foundZip)
             Next
             ' Count enumerates the folder again rather than reusing the loop above.
             If modDir.Count = 0 Then
@@ -227,8 +232,11 @@ Public Class Form1
                 Dim installDir As String = installSelector.SelectedItem & ""
                 For Each entry As ZipEntry In modZip
                     ' Entries that would resolve outside the install folder, such as "..\x", are
-                    ' skipped; existing files are overwritten.
+                    ' skipped; an existing file is first copied once to "<name>.bak", which
+                    ' Deactivate! puts back, and then overwritten.
                     If IsInsideFolder(installDir, entry.FileName) Then
+                        Dim target As String = Path.Combine(installDir, entry.FileName)
+                        If IO.File.Exists(target) AndAlso Not IO.File.Exists(target & ".bak") Then IO.File.Copy(target, target & ".bak")
                         entry.Extract(installDir, ExtractExistingFileAction.OverwriteSilently)
                     End If
                 Next
@@ -246,6 +254,8 @@ Public Class Form1
                     If modZip.Item(i).IsDirectory = False Then
                         If IsInsideFolder(installSelector.SelectedItem & "", modZip.Item(i).FileName) Then
                             IO.File.Delete(Path.Combine(installSelector.SelectedItem & "", modZip.Item(i).FileName))
+                            Dim target As String = Path.Combine(installSelector.SelectedItem & "", modZip.Item(i).FileName)
+                            If IO.File.Exists(target & ".bak") Then IO.File.Move(target & ".bak", target)
                         End If
                     ElseIf modZip.Item(i).FileName <> "data/" Then
 

@@ -64,6 +64,7 @@ Public Class Form1Tests
         Dim modZip = Path.Combine(folder, "[MOD] maps.zip")
         Using zip As New ZipFile()
             zip.AddEntry("data/map.txt", "map")
+            zip.AddEntry("new.txt", "new")
             zip.AddEntry("../outside.txt", "outside")
             zip.Save(modZip)
         End Using
@@ -147,26 +148,42 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub ActivateExtractsTheModInsideTheInstallAndDeactivateDeletesItAgain()
+    Public Sub ActivateExtractsTheModInsideTheInstallAndDeactivatePutsTheInstallBack()
         Dim install = Directory.CreateDirectory(Path.Combine(dir, "GC")).FullName
         Dim modZip = MakeMod(install)
-        Dim extracted = Path.Combine(install, "data", "map.txt")
+        Dim replaced = Path.Combine(Directory.CreateDirectory(Path.Combine(install, "data")).FullName, "map.txt")
+        Dim added = Path.Combine(install, "new.txt")
         Dim outside = Path.Combine(dir, "outside.txt")
+        File.WriteAllText(replaced, "original")
         AddInstall(install)
         Click(form.modSearch)
 
         Click(form.addRemove)
-        Assert.Equal("map", File.ReadAllText(extracted))
+        Assert.Equal("map", File.ReadAllText(replaced))
+        Assert.True(File.Exists(added))
         Assert.False(File.Exists(outside))
         Assert.Equal({"[ACTIVE!] " & modZip}, Items(form.modOptions))
         Assert.Equal("Deactivate!", form.addRemove.Text)
 
+        File.Copy(modZip, Path.Combine(install, "[MOD] another.zip"))
+        Click(form.modSearch)
+        Assert.Contains("[ACTIVE!] " & modZip, Items(form.modOptions))
+        Assert.Equal("Deactivate!", form.addRemove.Text)
+
         File.WriteAllText(outside, "kept")
         Click(form.addRemove)
-        Assert.False(File.Exists(extracted))
+        Assert.Equal("original", File.ReadAllText(replaced))
+        Assert.False(File.Exists(added))
         Assert.True(File.Exists(outside))
-        Assert.Equal({modZip}, Items(form.modOptions))
+        Assert.Contains(modZip, Items(form.modOptions))
         Assert.Equal("Activate!", form.addRemove.Text)
+
+        ' Another install lists its own mods, none of them active.
+        Click(form.addRemove)
+        AddInstall(dir)
+        form.installSelector.SelectedIndex = 1
+        Click(form.modSearch)
+        Assert.Equal({"Nothing :("}, Items(form.modOptions))
     End Sub
 
     <Fact>
