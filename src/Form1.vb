@@ -253,8 +253,8 @@ Public Class Form1
                     ' Only files are deleted; folders created by the mod stay in place.
                     If modZip.Item(i).IsDirectory = False Then
                         If IsInsideFolder(installSelector.SelectedItem & "", modZip.Item(i).FileName) Then
-                            IO.File.Delete(Path.Combine(installSelector.SelectedItem & "", modZip.Item(i).FileName))
                             Dim target As String = Path.Combine(installSelector.SelectedItem & "", modZip.Item(i).FileName)
+                            IO.File.Delete(target)
                             If IO.File.Exists(target & ".bak") Then IO.File.Move(target & ".bak", target)
                         End If
                     ElseIf modZip.Item(i).FileName <> "data/" Then
