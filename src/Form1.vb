@@ -147,8 +147,8 @@ Public Class Form1
         If fOk Then MessageBox.Show("Transfer succesfull!" & iBuff.ToString & iFTPHandle.ToString)
 
         ' The connection handle is closed before the session handle it was opened from.
-        InternetCloseHandle((iFTPHandle))
-        InternetCloseHandle((iBuff))
+        InternetCloseHandle(iFTPHandle)
+        InternetCloseHandle(iBuff)
 
         MessageBox.Show("Maps not uploaded to server yet :/")
     End Sub
