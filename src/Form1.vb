@@ -129,26 +129,26 @@ Public Class Form1
 
     Private Sub mapsInstall_Click(sender As Object, e As EventArgs) Handles mapsInstall.Click
 
-        Dim iBuff As Integer
+        Dim iSessionHandle As Integer
         Dim iFTPHandle As Integer
         Dim fOk As Boolean
 
         ' Access type 1 opens a direct connection with no proxy.
-        iBuff = InternetOpen("MyFTP Control",
+        iSessionHandle = InternetOpen("MyFTP Control",
     1, vbNullString, vbNullString, 0)
 
         ' Port 0 takes the default FTP port; service 1 selects FTP.
-        iFTPHandle = InternetConnect(iBuff, "ftp.mapserver.example",
+        iFTPHandle = InternetConnect(iSessionHandle, "ftp.mapserver.example",
     0, "FTP_USERNAME", "FTP_PASSWORD", 1, 0, 0)
 
         fOk = FtpGetFile(iFTPHandle, "/maps/basicGCmaps.zip",
     "c:\test\downloaded.ext", True, 1, 0, 0)
 
-        If fOk Then MessageBox.Show("Transfer succesfull!" & iBuff.ToString & iFTPHandle.ToString)
+        If fOk Then MessageBox.Show("Transfer succesfull!" & iSessionHandle.ToString & iFTPHandle.ToString)
 
         ' The connection handle is closed before the session handle it was opened from.
         InternetCloseHandle(iFTPHandle)
-        InternetCloseHandle(iBuff)
+        InternetCloseHandle(iSessionHandle)
 
         MessageBox.Show("Maps not uploaded to server yet :/")
     End Sub
