@@ -165,16 +165,16 @@ Public Class Form1
         'cool way to (potentially) search for mods with identifiers!
         If installSelector.SelectedIndex <> -1 And installSelector.Items.Contains("No active GC installs...") = False Then
             ' The "[MOD]" test runs on the full path, not just the file name.
-            Dim modDir = From modFiles In Directory.EnumerateFiles(installSelector.SelectedItem.ToString, "*.zip", SearchOption.TopDirectoryOnly) Where modFiles.Contains("[MOD]") = True
+            Dim modZips = From modFile In Directory.EnumerateFiles(installSelector.SelectedItem.ToString, "*.zip", SearchOption.TopDirectoryOnly) Where modFile.Contains("[MOD]") = True
             ' The active mod, when listed again, keeps its "[ACTIVE!] " prefix and activeMod its index.
             Dim active As String = If(activeMod = -1, Nothing, modOptions.Items(activeMod).ToString.Substring(10))
             modOptions.Items.Clear()
             activeMod = -1
-            For Each foundZip In modDir
+            For Each foundZip In modZips
                 If foundZip = active Then activeMod = modOptions.Items.Add("[ACTIVE!] " & foundZip) Else modOptions.Items.Add(foundZip)
             Next
             ' Count enumerates the folder again rather than reusing the loop above.
-            If modDir.Count = 0 Then
+            If modZips.Count = 0 Then
                 modOptions.Items.Add("Nothing :(")
             End If
         Else
