@@ -49,14 +49,14 @@ Public Class Form1
 
         Dim locArr(1) As Object
         Dim i As Integer
-        Dim verify As Microsoft.Win32.RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\\Wow6432Node\\Sierra OnLine\\Setup\\gc", False)
+        Dim setupKey As Microsoft.Win32.RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\\Wow6432Node\\Sierra OnLine\\Setup\\gc", False)
         'this takes the directory out of the subkey, and sets it to arr
-        If verify IsNot Nothing AndAlso verify.GetValue("path") IsNot Nothing Then
+        If setupKey IsNot Nothing AndAlso setupKey.GetValue("path") IsNot Nothing Then
             ' Drops the last character of the registry path, so "C:\Sierra\GC\" becomes
             ' "C:\Sierra\GC".
-            locArr(0) = verify.GetValue("path").ToString.Substring(0, verify.GetValue("path").ToString.Length() - 1)
+            locArr(0) = setupKey.GetValue("path").ToString.Substring(0, setupKey.GetValue("path").ToString.Length() - 1)
         End If
-        If verify IsNot Nothing Then verify.Close()
+        If setupKey IsNot Nothing Then setupKey.Close()
 
         ' i becomes 1 only when the registry gave a path, so the fixed folder lands in slot 1
         ' then, and in slot 0 otherwise.
